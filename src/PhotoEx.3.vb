@@ -273,14 +273,14 @@ Partial Friend NotInheritable Class PhotoEx
 	''' <param name="Color">Цвет добавляемых полей</param>
 	''' <param name="Advanced">Создавать тёмную рамку по краям</param>
 	''' <remarks>Размер полученной картинки должен быть 2 пикселя или больше</remarks>
-	Friend Sub Crop(ByVal Left As Integer, ByVal Top As Integer, ByVal Right As Integer, ByVal Bottom As Integer, ByVal Color As Color, ByVal Advanced As Boolean)
+	Friend Sub Crop(ByVal Left As Integer, ByVal Top As Integer, ByVal Right As Integer, ByVal Bottom As Integer, ByVal Color As System.Drawing.Color, ByVal Advanced As Boolean)
 		If Not UpdateState(ControlState.BusyPixels) Then Return
 
 		' Negative margins enlarge the picture and add padding. For width 100, Left -10 and
 		' Right 5, Wid is 105.
 		Dim Wid As Integer = m_Width - Left - Right
 		Dim Hei As Integer = m_Height - Top - Bottom
-		Dim Dark As Color
+		Dim Dark As System.Drawing.Color
 
 		If (Wid < 2) Or (Hei < 2) Then
 			' UpdateState has already set the busy state, so this early exit has to release

@@ -565,7 +565,7 @@ Partial Friend NotInheritable Class PhotoEx
 		For Y = 0 To Bitmap.Height - 1
 			For X = 0 To Bitmap.Width - 1
 				If Not m_Registered And ((X + Y) Mod 64) = 0 Then
-					Bitmap.SetPixel(X, Y, Color.Black)
+					Bitmap.SetPixel(X, Y, System.Drawing.Color.Black)
 				End If
 			Next X
 		Next Y
@@ -631,14 +631,14 @@ Partial Friend NotInheritable Class PhotoEx
 	''' Never changes state. In a busy state or outside the picture it returns Nothing, which
 	''' for Color is the default value.
 	''' </summary>
-	Friend Function GetPixel(ByVal X As Integer, ByVal Y As Integer) As Color
+	Friend Function GetPixel(ByVal X As Integer, ByVal Y As Integer) As System.Drawing.Color
 		Dim Pixel As Integer
 
 		If m_State = ControlState.NormalBitmap Then
 			If X < 0 Or Y < 0 Or X >= m_Bitmap.Width Or Y >= m_Bitmap.Height Then
 				Return Nothing
 			ElseIf Not m_Registered And ((X + Y) Mod 64) = 0 Then
-				Return Color.Black
+				Return System.Drawing.Color.Black
 			Else
 				Return m_Bitmap.GetPixel(X, Y)
 			End If
@@ -646,10 +646,10 @@ Partial Friend NotInheritable Class PhotoEx
 			If X < 0 Or Y < 0 Or X >= m_Width Or Y >= m_Height Then
 				Return Nothing
 			ElseIf Not m_Registered And ((X + Y) Mod 64) = 0 Then
-				Return Color.Black
+				Return System.Drawing.Color.Black
 			Else
 				Pixel = m_Channels * ((X) + ((Y) * m_Width))
-				Return Color.FromArgb(m_Pixels(Pixel + 0), m_Pixels(Pixel + 1), m_Pixels(Pixel + 2))
+				Return System.Drawing.Color.FromArgb(m_Pixels(Pixel + 0), m_Pixels(Pixel + 1), m_Pixels(Pixel + 2))
 			End If
 		Else
 			Return Nothing
@@ -660,7 +660,7 @@ Partial Friend NotInheritable Class PhotoEx
 	''' Works in whichever representation is current, without converting. Points outside the
 	''' picture are ignored.
 	''' </summary>
-	Friend Sub SetPixel(ByVal X As Integer, ByVal Y As Integer, ByVal Color As Color)
+	Friend Sub SetPixel(ByVal X As Integer, ByVal Y As Integer, ByVal Color As System.Drawing.Color)
 		Dim Pixel As Integer
 
 		If m_State = ControlState.NormalBitmap Then
@@ -834,7 +834,7 @@ Partial Friend NotInheritable Class PhotoEx
 	''' With a size under 2, CreateEmpty returns early, leaving no buffer, and IsValid returns
 	''' False.
 	''' </summary>
-	Friend Sub New(ByVal Width As Integer, ByVal Height As Integer, ByVal Color As Color)
+	Friend Sub New(ByVal Width As Integer, ByVal Height As Integer, ByVal Color As System.Drawing.Color)
 		MyBase.New()
 		m_Bitmap = Nothing
 		m_Width = 2
@@ -911,7 +911,7 @@ Partial Friend NotInheritable Class PhotoEx
 	''' Sizes under 2 leave the current picture untouched. The fourth byte of each pixel stays
 	''' 0.
 	''' </summary>
-	Friend Sub CreateEmpty(ByVal Width As Integer, ByVal Height As Integer, ByVal Color As Color)
+	Friend Sub CreateEmpty(ByVal Width As Integer, ByVal Height As Integer, ByVal Color As System.Drawing.Color)
 		Dim Red As Integer
 		Dim Green As Integer
 		Dim Blue As Integer

@@ -6,6 +6,8 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 
+Namespace Global
+
 ''' <summary>
 ''' This class holds a list of named Text and Image items. The constructor fills it with eighteen
 ''' border images, which can be reached by name through IndexOf or by position through GetAt.
@@ -496,3 +498,5 @@ Friend Class Resources
         m_Items.Add(R)
     End Sub
 End Class
+
+End Namespace
