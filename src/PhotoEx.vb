@@ -536,9 +536,11 @@ Partial Friend NotInheritable Class PhotoEx
 				m_Pixels(Pixel + 0) = m_Pixels(Pixel + 2)
 				m_Pixels(Pixel + 2) = Value
 			Next Pixel
-			m_Bitmap = New Bitmap(m_Width, m_Height, Imaging.PixelFormat.Format32bppArgb)
+			' Format32bppRgb ignores the fourth byte, which buffers built anew leave at 0, so it is
+			' not read as transparency.
+			m_Bitmap = New Bitmap(m_Width, m_Height, Imaging.PixelFormat.Format32bppRgb)
 			BitmapRectangle = New Rectangle(0, 0, GetWidth(), GetHeight())
-			BitmapData = m_Bitmap.LockBits(BitmapRectangle, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppArgb)
+			BitmapData = m_Bitmap.LockBits(BitmapRectangle, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppRgb)
 			System.Runtime.InteropServices.Marshal.Copy(m_Pixels, 0, BitmapData.Scan0, m_Channels * m_Bitmap.Width * m_Bitmap.Height)
 			m_Bitmap.UnlockBits(BitmapData)
 			m_Pixels = Nothing
