@@ -91,16 +91,16 @@ Public NotInheritable Class Color
 		Me.m_Blue = Blue
 	End Sub
 	Public Sub CreateFromColor(ByVal Color As System.Drawing.Color)
-		' Channels are stored as 0 to 255 values without scaling, and alpha is dropped.
-		Me.m_Red = Color.R
-		Me.m_Green = Color.G
-		Me.m_Blue = Color.B
+		' Channels are scaled from 0 to 255 down to 0 to 1, and alpha is dropped.
+		Me.m_Red = Color.R / 255
+		Me.m_Green = Color.G / 255
+		Me.m_Blue = Color.B / 255
 	End Sub
 	Public Sub CreateFromKnownColor(ByVal KnownColor As System.Drawing.KnownColor)
 		Dim RGB As System.Drawing.Color = System.Drawing.Color.FromKnownColor(KnownColor)
-		Me.m_Red = RGB.R
-		Me.m_Green = RGB.G
-		Me.m_Blue = RGB.B
+		Me.m_Red = RGB.R / 255
+		Me.m_Green = RGB.G / 255
+		Me.m_Blue = RGB.B / 255
 	End Sub
 
 #End Region ' Create
