@@ -132,9 +132,9 @@ Partial Friend NotInheritable Class PhotoEx
     ElseIf Type = Photo.PageType.RA2 Then
       Width = 430 : Height = 610
     ElseIf Type = Photo.PageType.RA3 Then
-      Width = 320 : Height = 450
+      Width = 305 : Height = 430
     ElseIf Type = Photo.PageType.RA4 Then
-      Width = 225 : Height = 320
+      Width = 215 : Height = 305
     ElseIf Type = Photo.PageType.A3extra Then
       Width = 322.44 : Height = 445.2
     ElseIf Type = Photo.PageType.A4extra Then
@@ -142,10 +142,10 @@ Partial Friend NotInheritable Class PhotoEx
     End If
 
     ' Sizes are in millimetres and become pixels at the given Dpi, and CInt rounds to the nearest
-    ' whole number, with ties going to even. For A4 at 300 dpi, 210 * 300 / 25.375 = 2482.76 gives
-    ' 2483 pixels wide, and 297 gives 3511 high.
-    Width = CInt(Width * Dpi / 25.375)
-    Height = CInt(Height * Dpi / 25.375)
+    ' whole number, with ties going to even. For A4 at 300 dpi, 210 * 300 / 25.4 = 2480.31 gives
+    ' 2480 pixels wide, and 297 gives 3508 high.
+    Width = CInt(Width * Dpi / 25.4)
+    Height = CInt(Height * Dpi / 25.4)
 
     ' Landscape swaps the sizes after rounding, so both orientations have the same pixel
     ' dimensions.
