@@ -661,10 +661,9 @@ Partial Friend NotInheritable Class PhotoEx
       Tones(m_Pixels(i + 2)) += 1
     Next i
 
-    ' Count is taken from Length, which counts every channel byte, while Tones holds three samples
-    ' per pixel. A 100 x 100 picture with 3 channels gives Length 30000 and Count 1500, so about 5
-    ' percent is trimmed at each end.
-    Dim Count As Integer = CInt(Length * Ignore / 100)
+    ' Tones holds three samples per pixel, so a 100 x 100 picture gives 30000 samples and Count
+    ' 1500, and 5 percent is trimmed at each end.
+    Dim Count As Integer = CInt(3 * m_Width * m_Height * Ignore / 100)
 
     Dim High As Integer = 255, TmpHigh As Integer = 0, Low As Integer = 0, TmpLow As Integer = 0, Difference As Integer
     TmpLow = 0

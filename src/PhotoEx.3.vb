@@ -237,15 +237,14 @@ Partial Friend NotInheritable Class PhotoEx
 		Dim Column(255) As Byte
 		Dim Avg As Double
 
-		' The sum is divided by m_Channels * m_Width * m_Height, although only three bytes per
-		' pixel are added.
-		Avg = 127.5
+		' The mean of the three colour bytes of every pixel.
+		Avg = 0
 		For i = 0 To Total - 1 Step m_Channels
 			Avg += m_Pixels(i + 0)
 			Avg += m_Pixels(i + 1)
 			Avg += m_Pixels(i + 2)
 		Next
-		Avg /= m_Channels * m_Width * m_Height
+		Avg /= 3 * m_Width * m_Height
 
 		' Values equal to Avg stay put, and others move away from it by Level. For Avg 100,
 		' Level 1.5 and i 200, the result is 250.
