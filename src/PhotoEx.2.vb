@@ -176,7 +176,8 @@ Partial Friend NotInheritable Class PhotoEx
   Friend Function Load(ByVal Path As String) As Boolean
     CreateFile(Path)
 
-    Return IsValid()
+    ' A failed load leaves the 2 x 2 default in the pixel state, with no bitmap.
+    Return Not m_Bitmap Is Nothing
   End Function
   Friend Function SaveBmp(ByVal Path As String) As Boolean
     If UpdateState(ControlState.BusyBitmap) = False Then Return False
