@@ -1,8 +1,8 @@
 Partial Friend NotInheritable Class PhotoEx
   Friend Sub CreatePhoto(ByRef PhotoEx As PhotoEx)
-    ' A source smaller than 2 x 2 is ignored and this object keeps its picture, because Delete
-    ' only runs after this check.
-    If PhotoEx.GetWidth < 2 Or PhotoEx.GetHeight < 2 Then Return
+    ' Nothing or a source smaller than 2 x 2 is ignored and this object keeps its picture, because
+    ' Delete only runs after this check.
+    If PhotoEx Is Nothing OrElse PhotoEx.GetWidth < 2 OrElse PhotoEx.GetHeight < 2 Then Return
 
     Delete()
 

@@ -960,7 +960,7 @@ Partial Friend NotInheritable Class PhotoEx
 	''' ignored and the current picture kept.
 	''' </summary>
 	Friend Sub CreateBitmap(ByRef Bitmap As Bitmap)
-		If Bitmap Is Nothing OrElse Bitmap.Width < 2 Or Bitmap.Height < 2 Then
+		If Bitmap Is Nothing OrElse Bitmap.Width < 2 OrElse Bitmap.Height < 2 Then
 			Exit Sub
 		End If
 		Delete()
