@@ -490,9 +490,10 @@ Partial Friend NotInheritable Class PhotoEx
         Dim RampMax = Sqrt(cx * cx + cy * cy)
         dMax = Max(1, Min(100, Quality))
         ' a is the number of angle samples, spread evenly from -Angle to +Angle degrees: Angle 10
-        ' with Quality 3 gives 30 samples. CInt rounds Angle first, so an Angle under 0.5 gives no
-        ' samples and every pixel keeps its value.
-        a = dMax * CInt(Angle)
+        ' with Quality 3 gives 30 samples. CInt rounds Abs(Angle) first, and with fewer than two
+        ' samples every pixel keeps its value.
+        a = dMax * CInt(Abs(Angle))
+        If a < 2 Then m_State = ControlState.NormalPixels : Exit Sub
         ' Block is 1 only when dMax is 1; CInt(0.5) and smaller round to 0, and then every pixel
         ' steps through the samples one by one.
         Block = CInt(1.0 / dMax)
