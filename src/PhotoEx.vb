@@ -429,16 +429,16 @@ Partial Friend NotInheritable Class PhotoEx
 		End If
 		dX = X - iX
 		dY = Y - iY
-		' On the last column or row, steps back one pixel and sets the fraction to 0, so the
-		' right and lower neighbours stay inside the buffer. Needs at least 2 columns and 2
-		' rows.
+		' On the last column or row, steps back one pixel and sets the fraction to 1, so the
+		' right and lower neighbours stay inside the buffer and the last pixel is the one read.
+		' Needs at least 2 columns and 2 rows.
 		If iX = m_Width - 1 Then
 			iX -= 1
-			dX = 0
+			dX = 1
 		End If
 		If iY = m_Height - 1 Then
 			iY -= 1
-			dY = 0
+			dY = 1
 		End If
 		Pixel = Channel + (m_Channels * (iX + (iY * m_Width)))
 		beX = m_Pixels(Pixel)
