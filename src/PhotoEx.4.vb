@@ -307,8 +307,8 @@ Partial Friend NotInheritable Class PhotoEx
         For i = 0 To Amount - 1
             ' Samples run from the pixel itself (i = 0) forward along Angle only, so the streak
             ' trails on one side; offsets are computed once here, not per pixel.
-            dx(i) = CInt(0.5 + i * Cos(PI * Angle / 180.0#))
-            dy(i) = CInt(0.5 + i * Sin(PI * Angle / 180.0#))
+            dx(i) = CInt(i * Cos(PI * Angle / 180.0#))
+            dy(i) = CInt(i * Sin(PI * Angle / 180.0#))
         Next i
 
         Pos1 = 0
