@@ -26,11 +26,13 @@ Friend Module Helpers
 	''' Counts the pixels in Area whose colour passes Test, leaving out the licence grid.
 	''' </summary>
 	Friend Function Count(ByVal Photo As Photo, ByVal Area As Rectangle, ByVal Test As Func(Of System.Drawing.Color, Boolean)) As Integer
+		Dim Found As Integer = 0
 		For Y As Integer = Area.Top To Area.Bottom - 1
 			For X As Integer = Area.Left To Area.Right - 1
-				If (X + Y) Mod 64 <> 0 AndAlso Test(Photo.GetPixel(X, Y)) Then Count += 1
+				If (X + Y) Mod 64 <> 0 AndAlso Test(Photo.GetPixel(X, Y)) Then Found += 1
 			Next
 		Next
+		Return Found
 	End Function
 
 	Friend Function TempFile(ByVal Name As String) As String
