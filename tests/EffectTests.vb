@@ -3,6 +3,15 @@
 ''' </summary>
 Public Class EffectTests
 
+	''' <summary>
+	''' A black Size x Size picture with one white pixel at (X, Y).
+	''' </summary>
+	Private Shared Function Dot(ByVal Size As Integer, ByVal X As Integer, ByVal Y As Integer) As Photo
+		Dim Picture As Photo = MakePhoto(Size, Size, Rgb(0, 0, 0))
+		Picture.SetPixel(X, Y, Rgb(255, 255, 255))
+		Return Picture
+	End Function
+
 	<Theory>
 	<InlineData("AddNoise")>
 	<InlineData("Diffuse")>
@@ -47,8 +56,7 @@ Public Class EffectTests
 				Assert.False(Before.Cast(Of Byte)().SequenceEqual(After.Cast(Of Byte)()))
 			Case "Dilation"
 				' Bytes next to a byte of the value take it: the four direct neighbours of a white dot.
-				Picture = MakePhoto(5, 5, Rgb(0, 0, 0))
-				Picture.SetPixel(2, 2, Rgb(255, 255, 255))
+				Picture = Dot(5, 2, 2)
 				Effect = New Effect(Picture)
 				Effect.Dilation(255, False)
 				AssertPixel(Picture, 2, 1, 255, 255, 255)
@@ -107,8 +115,7 @@ Public Class EffectTests
 			Case "RadialBlur"
 				' (4, 7) averages 45 samples on a half circle of radius 3; three of them meet the
 				' white pixel at (7, 4).
-				Picture = MakePhoto(8, 8, Rgb(0, 0, 0))
-				Picture.SetPixel(7, 4, Rgb(255, 255, 255))
+				Picture = Dot(8, 7, 4)
 				Effect = New Effect(Picture)
 				Effect.RadialBlur(90, 1)
 				AssertPixel(Picture, 4, 7, 17, 17, 17)
@@ -170,14 +177,12 @@ Public Class EffectTests
 	''' </summary>
 	<Fact>
 	Public Sub RadialBlurTakesNegativeAndSmallAngles()
-		Dim Picture As Photo = MakePhoto(8, 8, Rgb(0, 0, 0))
-		Picture.SetPixel(7, 4, Rgb(255, 255, 255))
+		Dim Picture As Photo = Dot(8, 7, 4)
 		Dim Effect As New Effect(Picture)
 		Effect.RadialBlur(-90, 1)
 		AssertPixel(Picture, 4, 7, 11, 11, 11)
 
-		Picture = MakePhoto(8, 8, Rgb(0, 0, 0))
-		Picture.SetPixel(5, 5, Rgb(255, 255, 255))
+		Picture = Dot(8, 5, 5)
 		Effect = New Effect(Picture)
 		Effect.RadialBlur(0.3, 2)
 		Effect.RadialBlur(1, 1)
@@ -185,8 +190,7 @@ Public Class EffectTests
 		AssertPixel(Picture, 4, 5, 0, 0, 0)
 
 		' From 10 down to -10 degrees in 20 samples, the last of which meets (7, 4).
-		Picture = MakePhoto(8, 8, Rgb(0, 0, 0))
-		Picture.SetPixel(7, 4, Rgb(255, 255, 255))
+		Picture = Dot(8, 7, 4)
 		Effect = New Effect(Picture)
 		Effect.RadialBlur(-10, 2)
 		AssertPixel(Picture, 7, 5, 13, 13, 13)
