@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class PhotoEx
         Dim OrigTop As Double = Min(Min(OrigY, OrigY_1), Min(OrigY_2, OrigY_3))
         Dim OrigBottom As Double = Max(Max(OrigY, OrigY_1), Max(OrigY_2, OrigY_3))
 
-        Dim Sx As Integer, Sy As Integer
+        Dim Sx As Double, Sy As Double
         Dim NewWidth As Integer = OrigRight - OrigLeft
         Dim NewHeight As Integer = OrigBottom - OrigTop
         ' Zoom scales the sampling radius so the whole turned picture fits inside the unchanged
@@ -57,8 +57,8 @@ Partial Friend NotInheritable Class PhotoEx
                 GetRadiusAndAngle(X, Y, CenterX, CenterY, Radius, Theta)
                 ' The mapping runs from each output pixel back into the source, so every output
                 ' pixel is written once.
-                Sx = CInt(CenterX + Zoom * Radius * Cos(Radian + Theta))
-                Sy = CInt(CenterY + Zoom * Radius * Sin(Radian + Theta))
+                Sx = CenterX + Zoom * Radius * Cos(Radian + Theta)
+                Sy = CenterY + Zoom * Radius * Sin(Radian + Theta)
                 TempBuffer(Index + 0) = GetPixelBilinear(Sx, Sy, 0)
                 TempBuffer(Index + 1) = GetPixelBilinear(Sx, Sy, 1)
                 TempBuffer(Index + 2) = GetPixelBilinear(Sx, Sy, 2)
@@ -353,11 +353,12 @@ Partial Friend NotInheritable Class PhotoEx
             PowerB = -0.2
         End If
 
-        ' Squaring weakens each factor sharply, e.g. 0.3 becomes 0.09.
+        ' Squaring weakens each factor sharply, e.g. 0.3 becomes 0.09; the blue factor keeps its
+        ' sign, so -0.2 becomes -0.04.
         If Soft Then
             PowerR *= PowerR
             PowerG *= PowerG
-            PowerB *= PowerB
+            PowerB *= Abs(PowerB)
         End If
 
         ' The shift is precomputed for all 256 inputs, so each pixel costs three lookups. With

@@ -517,6 +517,7 @@ Partial Friend NotInheritable Class PhotoEx
 			BitmapData = m_Bitmap.LockBits(BitmapRectangle, Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
 			System.Runtime.InteropServices.Marshal.Copy(BitmapData.Scan0, m_Pixels, 0, m_Channels * m_Bitmap.Width * m_Bitmap.Height)
 			m_Bitmap.UnlockBits(BitmapData)
+			m_Bitmap.Dispose()
 			m_Bitmap = Nothing
 			' Format32bppArgb keeps each pixel as B, G, R, A in memory. Swapping bytes 0 and 2
 			' gives the R, G, B order the rest of the class reads, and alpha stays in byte 3.

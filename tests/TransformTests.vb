@@ -76,11 +76,12 @@ Public Class TransformTests
 				Assert.Equal("2 x 4", Picture.Width & " x " & Picture.Height)
 				AssertPixel(Picture, 1, 0, 255, 0, 0)
 			Case "RotateAngle"
-				' Zoom 7 / 8 keeps the turned picture in the frame: (6, 4) samples (4, 4 + 1.75).
+				' Zoom 7 / 8 keeps the turned picture in the frame: (6, 4) samples (4, 4 + 1.75), a
+				' quarter of white row 5 and three quarters of the red row 6.
 				Picture = Marked(8, 8, 4, 6)
 				Call New Transform(Picture).Rotate(90.0)
 				Assert.Equal("8 x 8", Picture.Width & " x " & Picture.Height)
-				AssertPixel(Picture, 6, 4, 255, 0, 0)
+				AssertPixel(Picture, 6, 4, 255, 64, 64)
 				AssertPixel(Picture, 2, 4, 255, 255, 255)
 			Case "Resize"
 				' New column 1 maps to 7 / 3, the old column 2.
