@@ -610,6 +610,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
         Temp.DrawArc(Pen, Rectangle, StartAngle, SweepAngle)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -625,6 +626,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
         Temp.DrawBezier(Pen, Point1, Point2, Point3, Point4)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -643,6 +645,7 @@ Partial Friend NotInheritable Class PhotoEx
         ' it.
         If Brush IsNot Brushes.Transparent Then Temp.FillEllipse(Brush, Rectangle)
         If Pen IsNot Pens.Transparent Then Temp.DrawEllipse(Pen, Rectangle)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -659,7 +662,10 @@ Partial Friend NotInheritable Class PhotoEx
 
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
+        ' SmoothingMode does not reach DrawImage, so None scales by nearest neighbour here.
+        If SmoothingMode = Drawing2D.SmoothingMode.None Then Temp.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
         Temp.DrawImage(Image, Rectangle)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -674,6 +680,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
         Temp.DrawLine(Pen, Point1, Point2)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -690,6 +697,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp.SmoothingMode = SmoothingMode
         If Brush IsNot Brushes.Transparent Then Temp.FillPath(Brush, Path)
         If Pen IsNot Pens.Transparent Then Temp.DrawPath(Pen, Path)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -706,6 +714,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp.SmoothingMode = SmoothingMode
         If Not Brush Is Brushes.Transparent Then Temp.FillPolygon(Brush, Points)
         If Not Pen Is Pens.Transparent Then Temp.DrawPolygon(Pen, Points)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -721,6 +730,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
         Temp.DrawLines(Pen, Points)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -736,6 +746,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp.SmoothingMode = SmoothingMode
         If Brush IsNot Brushes.Transparent Then Temp.FillRectangle(Brush, Rectangle)
         If Pen IsNot Pens.Transparent Then Temp.DrawRectangle(Pen, Rectangle)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -751,6 +762,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.SmoothingMode = SmoothingMode
         Temp.DrawCurve(Pen, Points)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -771,6 +783,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp.SmoothingMode = SmoothingMode
         If Not Brush Is Brushes.Transparent Then Temp.FillClosedCurve(Brush, Points)
         If Not Pen Is Pens.Transparent Then Temp.DrawClosedCurve(Pen, Points)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -789,6 +802,7 @@ Partial Friend NotInheritable Class PhotoEx
         Temp = Graphics.FromImage(Me.m_Bitmap)
         Temp.TextRenderingHint = TextMode
         Temp.DrawString(Text, Font, Brush, Point.X, Point.Y)
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap
@@ -906,6 +920,8 @@ Partial Friend NotInheritable Class PhotoEx
 
         Temp.TextRenderingHint = TextMode
         Temp.DrawString(Text, Font, Brush, D1, D2, Drawer)
+        Drawer.Dispose()
+        Temp.Dispose()
 
         ' Update control state.
         Me.m_State = ControlState.NormalBitmap

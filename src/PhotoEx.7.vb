@@ -508,7 +508,10 @@ Partial Friend NotInheritable Class PhotoEx
 
         Dim gr As Graphics = Graphics.FromImage(Me.m_Bitmap)
         gr.SmoothingMode = SmoothingMode
+        ' SmoothingMode does not reach DrawImage, so None scales by nearest neighbour here.
+        If SmoothingMode = SmoothingMode.None Then gr.InterpolationMode = InterpolationMode.NearestNeighbor
         gr.DrawImage(PhotoEx.m_Bitmap, Rectangle)
+        gr.Dispose()
 
         PhotoEx.m_State = ControlState.NormalBitmap
         m_State = ControlState.NormalBitmap
@@ -563,6 +566,7 @@ Partial Friend NotInheritable Class PhotoEx
         ' Nearest-neighbour drawing. With a Dpi in PrintImage, resampling has already happened at
         ' the chosen resolution.
         ev.Graphics.SmoothingMode = SmoothingMode.None
+        ev.Graphics.InterpolationMode = InterpolationMode.NearestNeighbor
         ev.Graphics.DrawImage(Bitmap, PrintableRectangle)
         m_State = ControlState.NormalBitmap
 
@@ -577,13 +581,14 @@ Partial Friend NotInheritable Class PhotoEx
 
         If Dpi < 1 Or Dpi > 10000 Then
             ' The handler is attached only for this Print call and removed afterwards, even when
-            ' Print throws. This way repeated calls do not stack handlers.
+            ' Print throws, and the error then reaches the caller. This way repeated calls do not
+            ' stack handlers.
             AddHandler PrintDocument.PrintPage, AddressOf OnPrintPhoto
             Try
                 PrintDocument.Print()
-            Catch
+            Finally
+                RemoveHandler PrintDocument.PrintPage, AddressOf OnPrintPhoto
             End Try
-            RemoveHandler PrintDocument.PrintPage, AddressOf OnPrintPhoto
         Else
             Dim width As Integer = CInt(Dpi * GetWidth() / 96)
             Dim height As Integer = CInt(Dpi * GetHeight() / 96)
