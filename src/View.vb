@@ -109,7 +109,7 @@ Public NotInheritable Class View : Inherits Control
 		Dim Pen As New Pen(Me.ForeColor)
 
 		' Clear background.
-		Graphics.FillRectangle(Brush, 0, 0, Width - 1, Height - 1)
+		Graphics.FillRectangle(Brush, 0, 0, Width, Height)
 
 		' Draw image.
 		If (IsValid()) Then
@@ -205,6 +205,9 @@ Public NotInheritable Class View : Inherits Control
 			End If
 
 		End If
+
+		Brush.Dispose()
+		Pen.Dispose()
 
 	End Sub
 
@@ -441,7 +444,7 @@ Public NotInheritable Class View : Inherits Control
 	End Property
 
 	''' <summary>
-	''' Points collected under the previous mode stay in the history.
+	''' Changing the mode drops the points collected so far, so the next press starts a new shape.
 	''' </summary>
 	Public Property Tracking() As TrackType
 		Get
@@ -449,6 +452,7 @@ Public NotInheritable Class View : Inherits Control
 		End Get
 		Set(ByVal Value As TrackType)
 			m_Track = Value
+			m_TrackPoints.Clear()
 		End Set
 	End Property
 

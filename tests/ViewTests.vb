@@ -122,4 +122,21 @@ Public Class ViewTests
 		Assert.Equal(Expected, Reported)
 	End Sub
 
+	''' <summary>
+	''' Points of an unfinished polyline are dropped when the mode changes, so a press in Point
+	''' mode reports at once.
+	''' </summary>
+	<Fact>
+	Public Sub ChangingTheModeStartsANewShape()
+		Dim Control As View = MakeView()
+		Control.ZoomToFit()
+		Dim Reported As String = ""
+		AddHandler Control.OnTrackPoint, Sub(P) Reported = P.X & "," & P.Y
+		Control.Tracking = View.TrackType.Polyline
+		Mouse(Control, "OnMouseDown", MouseButtons.Left, 40, 60)
+		Control.Tracking = View.TrackType.Point
+		Mouse(Control, "OnMouseDown", MouseButtons.Left, 100, 120)
+		Assert.Equal("50,60", Reported)
+	End Sub
+
 End Class
