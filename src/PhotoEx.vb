@@ -413,10 +413,10 @@ Partial Friend NotInheritable Class PhotoEx
 		Dim dX As Double
 		Dim dY As Double
 		Dim Pixel As Integer
-		Dim beX As Byte
-		Dim beY As Byte
-		Dim Xe As Byte
-		Dim Ye As Byte
+		Dim TopLeft As Byte
+		Dim TopRight As Byte
+		Dim BottomRight As Byte
+		Dim BottomLeft As Byte
 
 		'################################################################################
 		'# No buffering
@@ -441,12 +441,12 @@ Partial Friend NotInheritable Class PhotoEx
 			dY = 1
 		End If
 		Pixel = Channel + (m_Channels * (iX + (iY * m_Width)))
-		beX = m_Pixels(Pixel)
-		beY = m_Pixels(Pixel + m_Channels)
-		Xe = m_Pixels(Pixel + m_Channels + (m_Channels * m_Width))
-		Ye = m_Pixels(Pixel + (m_Channels * m_Width))
+		TopLeft = m_Pixels(Pixel)
+		TopRight = m_Pixels(Pixel + m_Channels)
+		BottomRight = m_Pixels(Pixel + m_Channels + (m_Channels * m_Width))
+		BottomLeft = m_Pixels(Pixel + (m_Channels * m_Width))
 		' The four weights add up to 1, so the result stays within 0 to 255.
-		Return CByte((1 - dX) * (1 - dY) * beX + dX * (1 - dY) * beY + dX * dY * Xe + (1 - dX) * dY * Ye)
+		Return CByte((1 - dX) * (1 - dY) * TopLeft + dX * (1 - dY) * TopRight + dX * dY * BottomRight + (1 - dX) * dY * BottomLeft)
 	End Function
 
 	''' <summary>
@@ -751,8 +751,8 @@ Partial Friend NotInheritable Class PhotoEx
 	Friend Sub SetSubImage(ByVal Left As Integer, ByVal Top As Integer, ByVal Right As Integer, ByVal Bottom As Integer, ByRef PhotoEx As PhotoEx)
 		Dim DestinationPixel As Integer
 		Dim SourcePixel As Integer
-		Dim Width As Integer
-		Dim Height As Integer
+		Dim SourceX As Integer
+		Dim SourceY As Integer
 		Dim X As Integer
 		Dim Y As Integer
 
@@ -772,9 +772,9 @@ Partial Friend NotInheritable Class PhotoEx
 					If X >= 0 And X < m_Width Then
 						' The source column is (source width - 1) * (X - Left) / (Right -
 						' Left), rounded. With width 5, Left 10, Right 18 and X 14 it is 2.
-						Width = CInt(((PhotoEx.m_Width - 1) * (X - Left)) / (Right - Left))
-						Height = CInt(((PhotoEx.m_Height - 1) * (Y - Top)) / (Bottom - Top))
-						SourcePixel = m_Channels * ((Width) + ((Height) * PhotoEx.m_Width))
+						SourceX = CInt(((PhotoEx.m_Width - 1) * (X - Left)) / (Right - Left))
+						SourceY = CInt(((PhotoEx.m_Height - 1) * (Y - Top)) / (Bottom - Top))
+						SourcePixel = m_Channels * ((SourceX) + ((SourceY) * PhotoEx.m_Width))
 						DestinationPixel = m_Channels * ((X) + ((Y) * m_Width))
 						m_Pixels(DestinationPixel + 0) = PhotoEx.m_Pixels(SourcePixel + 0)
 						m_Pixels(DestinationPixel + 1) = PhotoEx.m_Pixels(SourcePixel + 1)
