@@ -144,29 +144,26 @@ Partial Friend NotInheritable Class PhotoEx
     Friend Sub Hue(ByVal Hue As Double)
         If Not UpdateState(ControlState.BusyPixels) Then Exit Sub
 
-        Dim L As Integer
         Dim Size As Integer = m_Channels * m_Width * m_Height
-        Dim Temp(255) As Byte
-        Dim H, S, V As Double
+        Dim H, L, S As Double
 
         For pos = 0 To Size - 1 Step m_Channels
-            ' Bytes 0, 1 and 2 are taken as blue, green and red here.
-            Dim B As Double = m_Pixels(pos + 0) / 255.0
+            Dim R As Double = m_Pixels(pos + 0) / 255.0
             Dim G As Double = m_Pixels(pos + 1) / 255.0
-            Dim R As Double = m_Pixels(pos + 2) / 255.0
-            GetHLS(B, G, R, H, S, V)
+            Dim B As Double = m_Pixels(pos + 2) / 255.0
+            GetHLS(R, G, B, H, L, S)
             H += Hue
             ' H wraps only once; a shift still outside 0 to 360 after one wrap is clamped, e.g. H
             ' 100 plus 700 gives 440 and then 360.
             If H < 0 Then H += 360.0
             If H > 360 Then H -= 360.0
             H = Min(Max(0, H), 360)
-            GetRGB(H, S, V, B, G, R)
+            GetRGB(H, L, S, R, G, B)
 
             ' CByte throws OverflowException if a channel comes back outside 0 to 1.
-            m_Pixels(pos + 0) = CByte(255.0 * B)
+            m_Pixels(pos + 0) = CByte(255.0 * R)
             m_Pixels(pos + 1) = CByte(255.0 * G)
-            m_Pixels(pos + 2) = CByte(255.0 * R)
+            m_Pixels(pos + 2) = CByte(255.0 * B)
         Next pos
         m_State = ControlState.NormalPixels
     End Sub
@@ -209,25 +206,22 @@ Partial Friend NotInheritable Class PhotoEx
     Friend Sub Lightness(ByVal Lightness As Double)
         If Not UpdateState(ControlState.BusyPixels) Then Exit Sub
 
-        Dim L As Integer
         Dim Size As Integer = m_Channels * m_Width * m_Height
-        Dim Temp(255) As Byte
-        Dim H, S, V As Double
+        Dim H, L, S As Double
 
         For pos = 0 To Size - 1 Step m_Channels
-            Dim B As Double = m_Pixels(pos + 0) / 255.0
+            Dim R As Double = m_Pixels(pos + 0) / 255.0
             Dim G As Double = m_Pixels(pos + 1) / 255.0
-            Dim R As Double = m_Pixels(pos + 2) / 255.0
-            GetHLS(B, G, R, H, S, V)
-            ' Adds to S, the second value GetHLS returns, kept within 0 to 1; H and V go back to
-            ' GetRGB unchanged.
-            S += Lightness
-            S = Min(Max(0, S), 1)
-            GetRGB(H, S, V, B, G, R)
+            Dim B As Double = m_Pixels(pos + 2) / 255.0
+            GetHLS(R, G, B, H, L, S)
+            ' The lightness is kept within 0 to 1; hue and saturation go back to GetRGB unchanged.
+            L += Lightness
+            L = Min(Max(0, L), 1)
+            GetRGB(H, L, S, R, G, B)
 
-            m_Pixels(pos + 0) = CByte(255.0 * B)
+            m_Pixels(pos + 0) = CByte(255.0 * R)
             m_Pixels(pos + 1) = CByte(255.0 * G)
-            m_Pixels(pos + 2) = CByte(255.0 * R)
+            m_Pixels(pos + 2) = CByte(255.0 * B)
         Next pos
         m_State = ControlState.NormalPixels
     End Sub
