@@ -705,15 +705,15 @@ Partial Friend NotInheritable Class PhotoEx
 					tempOffset = m_Channels * (i + j * m_Width)
 					curOffset = m_Channels * (i + (m_Height - 1 - j) * m_Width)
 
-					r = m_Pixels(tempOffset + 2)
+					b = m_Pixels(tempOffset + 2)
 					g = m_Pixels(tempOffset + 1)
-					b = m_Pixels(tempOffset + 0)
+					r = m_Pixels(tempOffset + 0)
 					m_Pixels(tempOffset + 2) = m_Pixels(curOffset + 2)
 					m_Pixels(tempOffset + 1) = m_Pixels(curOffset + 1)
 					m_Pixels(tempOffset + 0) = m_Pixels(curOffset + 0)
-					m_Pixels(curOffset + 2) = CByte(r)
+					m_Pixels(curOffset + 2) = CByte(b)
 					m_Pixels(curOffset + 1) = CByte(g)
-					m_Pixels(curOffset + 0) = CByte(b)
+					m_Pixels(curOffset + 0) = CByte(r)
 				Next
 			Next
 		Else
@@ -723,15 +723,15 @@ Partial Friend NotInheritable Class PhotoEx
 					tempOffset = m_Channels * (i + j * m_Width)
 					curOffset = m_Channels * (m_Width - 1 - i + j * m_Width)
 
-					r = m_Pixels(tempOffset + 2)
+					b = m_Pixels(tempOffset + 2)
 					g = m_Pixels(tempOffset + 1)
-					b = m_Pixels(tempOffset + 0)
+					r = m_Pixels(tempOffset + 0)
 					m_Pixels(tempOffset + 2) = m_Pixels(curOffset + 2)
 					m_Pixels(tempOffset + 1) = m_Pixels(curOffset + 1)
 					m_Pixels(tempOffset + 0) = m_Pixels(curOffset + 0)
-					m_Pixels(curOffset + 2) = CByte(r)
+					m_Pixels(curOffset + 2) = CByte(b)
 					m_Pixels(curOffset + 1) = CByte(g)
-					m_Pixels(curOffset + 0) = CByte(b)
+					m_Pixels(curOffset + 0) = CByte(r)
 				Next
 			Next
 		End If

@@ -10,16 +10,15 @@ Partial Friend NotInheritable Class PhotoEx
         If Not UpdateState(ControlState.BusyPixels) Then Exit Sub
 
         Dim Temp() As Byte
-        Dim i, j, k, L As Integer
-        Dim Pos1, Pos2, Radius As Integer
+        Dim i, j, L As Integer
+        Dim Pos1, Pos2, Samples As Integer
         Dim R, G, B As Integer
 
-        Radius = 2 * Amount + 1
+        Samples = 2 * Amount + 1
         ReDim Temp(m_Channels * m_Width * m_Height - 1)
 
         ' Each pass is a vertical box average into Temp, then a horizontal one back into m_Pixels;
-        ' the pair runs twice. Radius is the sample count: Amount 3 gives 7 samples and a divisor
-        ' of 7.
+        ' the pair runs twice. Amount 3 gives 7 samples and a divisor of 7.
         For pass = 0 To 1
             Pos1 = 0
             For y = 0 To m_Height - 1
@@ -29,7 +28,7 @@ Partial Friend NotInheritable Class PhotoEx
                     For L = -Amount To Amount
                         j = L + y
                         ' Rows past the edge are clamped to the edge row, so edge pixels count
-                        ' several times and the divisor stays Radius.
+                        ' several times and the divisor stays Samples.
                         If j < 0 Then j = 0
                         If j >= m_Height Then j = m_Height - 1
                         Pos2 = m_Channels * (x + j * m_Width)
@@ -38,9 +37,9 @@ Partial Friend NotInheritable Class PhotoEx
                         B += m_Pixels(Pos2 + 2)
                     Next L
 
-                    Temp(Pos1 + 0) = CByte(R / Radius)
-                    Temp(Pos1 + 1) = CByte(G / Radius)
-                    Temp(Pos1 + 2) = CByte(B / Radius)
+                    Temp(Pos1 + 0) = CByte(R / Samples)
+                    Temp(Pos1 + 1) = CByte(G / Samples)
+                    Temp(Pos1 + 2) = CByte(B / Samples)
                     Pos1 += m_Channels
                 Next x
             Next y
@@ -56,14 +55,14 @@ Partial Friend NotInheritable Class PhotoEx
                         If j < 0 Then j = 0
                         If j >= m_Width Then j = m_Width - 1
                         j *= m_Channels
-                        R += Temp(i + j + 2)
+                        R += Temp(i + j + 0)
                         G += Temp(i + j + 1)
-                        B += Temp(i + j + 0)
+                        B += Temp(i + j + 2)
                     Next L
 
-                    m_Pixels(Pos1 + 0) = CByte(R / Radius)
-                    m_Pixels(Pos1 + 1) = CByte(G / Radius)
-                    m_Pixels(Pos1 + 2) = CByte(B / Radius)
+                    m_Pixels(Pos1 + 0) = CByte(R / Samples)
+                    m_Pixels(Pos1 + 1) = CByte(G / Samples)
+                    m_Pixels(Pos1 + 2) = CByte(B / Samples)
                     Pos1 += m_Channels
                 Next x
             Next y

@@ -513,7 +513,7 @@ Partial Friend NotInheritable Class PhotoEx
         Dim Xf As Double, Yf As Double
         Dim SampleX As Double, SampleY As Double
         Dim NewX As Integer, NewY As Integer
-        Dim i As Integer, j As Integer
+        Dim j As Integer
         Dim NumPixels As Integer
         Dim Blue As Integer, Green As Integer, Red As Integer
         Dim NewRadius As Double
@@ -546,9 +546,9 @@ Partial Friend NotInheritable Class PhotoEx
                     ' If this sample is within bounds, fetch it and accumulate
                     If NewX >= 0 And NewX < m_Width And NewY >= 0 And NewY < m_Height Then
                         OrigIndex = m_Channels * (NewX + NewY * m_Width)
-                        Blue += TempBuffer(OrigIndex + 0)
+                        Red += TempBuffer(OrigIndex + 0)
                         Green += TempBuffer(OrigIndex + 1)
-                        Red += TempBuffer(OrigIndex + 2)
+                        Blue += TempBuffer(OrigIndex + 2)
                         NumPixels += 1
                     End If
                     SampleX += Xf
@@ -556,9 +556,9 @@ Partial Friend NotInheritable Class PhotoEx
                 Next j
                 ' Average the values and stuff 'em back in the input buffer
                 If NumPixels > 0 Then
-                    m_Pixels(NewIndex + 0) = CByte(Blue / NumPixels)
+                    m_Pixels(NewIndex + 0) = CByte(Red / NumPixels)
                     m_Pixels(NewIndex + 1) = CByte(Green / NumPixels)
-                    m_Pixels(NewIndex + 2) = CByte(Red / NumPixels)
+                    m_Pixels(NewIndex + 2) = CByte(Blue / NumPixels)
                 End If
                 NewIndex += m_Channels
             Next X
