@@ -492,15 +492,14 @@ Partial Friend NotInheritable Class PhotoEx
 
 		' The source is copied so that sampled pixels are never ones already written in this
 		' pass.
-		Dim Where(m_Channels * m_Width * m_Height - 1) As Byte
-		m_Pixels.CopyTo(Where, 0)
+		Dim Copy(m_Channels * m_Width * m_Height - 1) As Byte
+		m_Pixels.CopyTo(Copy, 0)
 
-		Dim i, j, y As Integer
+		Dim i, j, k As Integer
 		Dim index As Integer
 
-		Dim af(1), bf(1) As Integer
-		Dim ag(1), bg(1) As Integer
-		Dim ab(2), bb(1) As Integer
+		Dim SampleX(1), SampleY(1), Offset(1) As Integer
+		Dim Red(1), Green(1), Blue(1) As Integer
 
 		Dim Dx As Double = Distance * Math.Cos(Math.PI * Angle / 180.0)
 		Dim Dy As Double = Distance * Math.Sin(Math.PI * Angle / 180.0)
@@ -512,32 +511,32 @@ Partial Friend NotInheritable Class PhotoEx
 			For i = 0 To m_Width - 1
 				' The offsets are rounded to whole pixels when stored in Integer arrays, then
 				' clamped to the picture's edges.
-				af(0) = i + Dx
-				bf(0) = j + Dy
-				af(1) = i - Dx
-				bf(1) = j - Dy
+				SampleX(0) = i + Dx
+				SampleY(0) = j + Dy
+				SampleX(1) = i - Dx
+				SampleY(1) = j - Dy
 
-				For y = 0 To 1
-					If af(y) < 0 Then af(y) = 0
-					If af(y) >= m_Width Then af(y) = m_Width - 1
-					If bf(y) < 0 Then bf(y) = 0
-					If bf(y) >= m_Height Then bf(y) = m_Height - 1
+				For k = 0 To 1
+					If SampleX(k) < 0 Then SampleX(k) = 0
+					If SampleX(k) >= m_Width Then SampleX(k) = m_Width - 1
+					If SampleY(k) < 0 Then SampleY(k) = 0
+					If SampleY(k) >= m_Height Then SampleY(k) = m_Height - 1
 
-					ab(y) = m_Channels * (af(y) + bf(y) * m_Width)
-					ag(y) = Where(ab(y) + 0)
-					bg(y) = Where(ab(y) + 1)
-					bb(y) = Where(ab(y) + 2)
+					Offset(k) = m_Channels * (SampleX(k) + SampleY(k) * m_Width)
+					Red(k) = Copy(Offset(k) + 0)
+					Green(k) = Copy(Offset(k) + 1)
+					Blue(k) = Copy(Offset(k) + 2)
 				Next
 
 				' The pixel ahead is mixed with the inverse of the pixel behind. A flat area
 				' gives 127.5, which rounds to 128 and lands near 127 after scaling.
-				ag(0) = (ag(0) + (255 - ag(1))) / 2.0
-				bg(0) = (bg(0) + (255 - bg(1))) / 2.0
-				bb(0) = (bb(0) + (255 - bb(1))) / 2.0
+				Red(0) = (Red(0) + (255 - Red(1))) / 2.0
+				Green(0) = (Green(0) + (255 - Green(1))) / 2.0
+				Blue(0) = (Blue(0) + (255 - Blue(1))) / 2.0
 
-				m_Pixels(index + 0) = ToByte(127.0 + (ag(0) - 127) * Value)
-				m_Pixels(index + 1) = ToByte(127.0 + (bg(0) - 127) * Value)
-				m_Pixels(index + 2) = ToByte(127.0 + (bb(0) - 127) * Value)
+				m_Pixels(index + 0) = ToByte(127.0 + (Red(0) - 127) * Value)
+				m_Pixels(index + 1) = ToByte(127.0 + (Green(0) - 127) * Value)
+				m_Pixels(index + 2) = ToByte(127.0 + (Blue(0) - 127) * Value)
 
 				index += m_Channels
 			Next
