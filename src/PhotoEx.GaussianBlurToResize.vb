@@ -287,14 +287,13 @@ Partial Friend NotInheritable Class PhotoEx
         If Not UpdateState(ControlState.BusyPixels) Then Exit Sub
 
         Dim Temp() As Byte
-        Dim i, k, Pos1, Pos2 As Integer
+        Dim i, Pos1, Pos2 As Integer
         Dim R, G, B As Integer
-        Dim Radius = Amount
         ReDim Temp(m_Channels * m_Width * m_Height - 1)
         ' Samples come from this copy because results are written in place.
         m_Pixels.CopyTo(Temp, 0)
 
-        Dim x, y, j, l, xoff, yoff As Integer
+        Dim x, y, xoff, yoff As Integer
         Dim dx(Amount - 1) As Integer
         Dim dy(Amount - 1) As Integer
         For i = 0 To Amount - 1
@@ -326,9 +325,9 @@ Partial Friend NotInheritable Class PhotoEx
 
                 ' The divisor equals the sample count, since offsets are clamped into the image
                 ' rather than skipped.
-                m_Pixels(Pos1 + 0) = CByte(R / Radius)
-                m_Pixels(Pos1 + 1) = CByte(G / Radius)
-                m_Pixels(Pos1 + 2) = CByte(B / Radius)
+                m_Pixels(Pos1 + 0) = CByte(R / Amount)
+                m_Pixels(Pos1 + 1) = CByte(G / Amount)
+                m_Pixels(Pos1 + 2) = CByte(B / Amount)
                 Pos1 += m_Channels
             Next x
         Next y
@@ -347,8 +346,8 @@ Partial Friend NotInheritable Class PhotoEx
         ' value.
         FillByteArray(m_Pixels, 0)
 
-        Dim Pos1, Pos2, a, b, c, d, e, f, g, h, L, k As Integer
-        Dim x, y, x1, x2, y1, y2, yo, xo, xp, yp, xx, yy As Integer
+        Dim Pos1, Pos2, a, b, c, d, e, f, g, h As Integer
+        Dim x, y, x1, x2, y1, y2, yo, xo As Integer
 
         If Vertical Then
             ' Width 200, height 100 and Angle 45 give a = 50, b = 149 and c = 12 (CInt(12.5)
@@ -377,10 +376,10 @@ Partial Friend NotInheritable Class PhotoEx
                 End If
 
                 For y = 0 To m_Height - 1
-                    ' xo holds the target row here, spread between y1 and y2.
-                    xo = CInt(y1 + ((y2 - y1) * y / (m_Height - 1)))
+                    ' The target row yo is spread between y1 and y2.
+                    yo = CInt(y1 + ((y2 - y1) * y / (m_Height - 1)))
                     Pos1 = m_Channels * (x + y * m_Width)
-                    Pos2 = m_Channels * (x1 + xo * m_Width)
+                    Pos2 = m_Channels * (x1 + yo * m_Width)
 
                     m_Pixels(Pos2 + 0) = Temp(Pos1 + 0)
                     m_Pixels(Pos2 + 1) = Temp(Pos1 + 1)
@@ -431,9 +430,8 @@ Partial Friend NotInheritable Class PhotoEx
         If Not UpdateState(ControlState.BusyPixels) Then Exit Sub
 
         Dim L As Integer
-        ' This local Min hides Math.Min inside this method. It is the current band number, 1 to
-        ' Levels, and Thresh is that band's upper edge.
-        Dim Min As Integer = 1
+        ' Band is the current band number, 1 to Levels, and Thresh is that band's upper edge.
+        Dim Band As Integer = 1
         Dim Size As Integer = m_Channels * m_Width * m_Height
         Dim Temp() As Byte
 
@@ -441,18 +439,18 @@ Partial Friend NotInheritable Class PhotoEx
         ReDim Temp(255)
         For L = 0 To 255
             If L > Thresh Then
-                Min += 1
+                Band += 1
                 Thresh += 255.0 / Levels
             End If
             ' The first band maps to 0, the last to 255, the others to the band middle. Levels 4:
             ' 0-63 give 0, 64-127 give 96, 128-191 give 159, 192-255 give 255. With Levels 1 the
             ' threshold is never passed and every value maps to 0.
-            If Min = 1 Then
+            If Band = 1 Then
                 Temp(L) = 0
-            ElseIf Min = Levels Then
+            ElseIf Band = Levels Then
                 Temp(L) = 255
             Else
-                Temp(L) = CByte(((Min - 0.5) * 255.0) / Levels)
+                Temp(L) = CByte(((Band - 0.5) * 255.0) / Levels)
             End If
         Next L
 
@@ -475,27 +473,27 @@ Partial Friend NotInheritable Class PhotoEx
         Dim cx = 0.5 * m_Width
         Dim cy = 0.5 * m_Height
         Dim CosAngle(), SinAngle() As Double
-        Dim i, x, y, j, Pos, Block, Radius As Integer
-        Dim R, G, B, Alpha, Red, Green, Blue As Integer
-        Dim a, dMax As Integer
+        Dim i, x, y, j, Pos, Block, Stride As Integer
+        Dim Count, Red, Green, Blue As Integer
+        Dim Samples, dMax As Integer
 
-        Dim DeltaDegrees = PI * Angle / 180.0
+        Dim DeltaRadians = PI * Angle / 180.0
         Dim RampMax = Sqrt(cx * cx + cy * cy)
         dMax = Max(1, Min(100, Quality))
-        ' a is the number of angle samples, spread evenly from -Angle to +Angle degrees: Angle 10
-        ' with Quality 3 gives 30 samples. CInt rounds Abs(Angle) first, and with fewer than two
-        ' samples every pixel keeps its value.
-        a = dMax * CInt(Abs(Angle))
-        If a < 2 Then m_State = ControlState.NormalPixels : Exit Sub
+        ' Samples is the number of angle samples, spread evenly from -Angle to +Angle degrees:
+        ' Angle 10 with Quality 3 gives 30 samples. CInt rounds Abs(Angle) first, and with fewer
+        ' than two samples every pixel keeps its value.
+        Samples = dMax * CInt(Abs(Angle))
+        If Samples < 2 Then m_State = ControlState.NormalPixels : Exit Sub
         ' Block is 1 only when dMax is 1; CInt(0.5) and smaller round to 0, and then every pixel
         ' steps through the samples one by one.
         Block = CInt(1.0 / dMax)
-        Radius = 1
+        Stride = 1
 
-        ReDim CosAngle(a), SinAngle(a)
-        For i = 0 To a - 1
-            CosAngle(i) = Cos(-DeltaDegrees + (2 * DeltaDegrees * i) / (a - 1))
-            SinAngle(i) = Sin(-DeltaDegrees + (2 * DeltaDegrees * i) / (a - 1))
+        ReDim CosAngle(Samples), SinAngle(Samples)
+        For i = 0 To Samples - 1
+            CosAngle(i) = Cos(-DeltaRadians + (2 * DeltaRadians * i) / (Samples - 1))
+            SinAngle(i) = Sin(-DeltaRadians + (2 * DeltaRadians * i) / (Samples - 1))
         Next i
 
         Pos = 0
@@ -505,11 +503,11 @@ Partial Friend NotInheritable Class PhotoEx
                 zoomy = y - cy
                 Distance = Max(1, Sqrt(zoomx * zoomx + zoomy * zoomy))
                 ' With Block 1 the step grows as pixels get closer to the centre, where rotation
-                ' moves them less; the step stays between 1 and a - 1.
-                Radius = Min(a - 1, Max(1, CInt(Block * RampMax / Distance)))
+                ' moves them less; the step stays between 1 and Samples - 1.
+                Stride = Min(Samples - 1, Max(1, CInt(Block * RampMax / Distance)))
 
-                Red = 0 : Green = 0 : Blue = 0 : Alpha = 0
-                For i = 0 To a - 1 Step Radius
+                Red = 0 : Green = 0 : Blue = 0 : Count = 0
+                For i = 0 To Samples - 1 Step Stride
                     Dim xx = CInt(cx + zoomx * CosAngle(i) - zoomy * SinAngle(i))
                     Dim yy = CInt(cy + zoomx * SinAngle(i) + zoomy * CosAngle(i))
                     If xx >= 0 And xx < m_Width And yy >= 0 And yy < m_Height Then
@@ -517,15 +515,15 @@ Partial Friend NotInheritable Class PhotoEx
                         Red += Temp(j + 0)
                         Green += Temp(j + 1)
                         Blue += Temp(j + 2)
-                        Alpha += 1
+                        Count += 1
                     End If
                 Next i
                 ' A pixel whose rotated samples all fall outside the image keeps its original
                 ' value.
-                If Alpha > 0 Then
-                    m_Pixels(Pos + 0) = CByte(Red / Alpha)
-                    m_Pixels(Pos + 1) = CByte(Green / Alpha)
-                    m_Pixels(Pos + 2) = CByte(Blue / Alpha)
+                If Count > 0 Then
+                    m_Pixels(Pos + 0) = CByte(Red / Count)
+                    m_Pixels(Pos + 1) = CByte(Green / Count)
+                    m_Pixels(Pos + 2) = CByte(Blue / Count)
                 End If
                 Pos += m_Channels
             Next
