@@ -414,9 +414,8 @@ Partial Friend NotInheritable Class PhotoEx
                 Next
             Next
 
-            ' Despite the names, bottomleft holds the top-right corner and topright the
-            ' bottom-left corner. Each artwork corner lands in the matching frame corner
-            ' unmirrored, because the offset from the image edge is kept on both sides.
+            ' Each artwork corner lands in the matching frame corner unmirrored, because the
+            ' offset from the image edge is kept on both sides.
             For y = 0 To BorderHeight - 1
                 For x = 0 To BorderWidth - 1
                     X1 = x : Y1 = y
@@ -425,20 +424,20 @@ Partial Friend NotInheritable Class PhotoEx
                     newPixels(topleft + 1) = BorderImage.GetGreen(x, y)
                     newPixels(topleft + 2) = BorderImage.GetBlue(x, y)
                     X1 = newWidth - 1 - x : Y1 = y
-                    bottomleft = m_Channels * (X1 + Y1 * newWidth)
-                    newPixels(bottomleft + 0) = BorderImage.GetRed(BorderImage.Width - 1 - x, y)
-                    newPixels(bottomleft + 1) = BorderImage.GetGreen(BorderImage.Width - 1 - x, y)
-                    newPixels(bottomleft + 2) = BorderImage.GetBlue(BorderImage.Width - 1 - x, y)
+                    topright = m_Channels * (X1 + Y1 * newWidth)
+                    newPixels(topright + 0) = BorderImage.GetRed(BorderImage.Width - 1 - x, y)
+                    newPixels(topright + 1) = BorderImage.GetGreen(BorderImage.Width - 1 - x, y)
+                    newPixels(topright + 2) = BorderImage.GetBlue(BorderImage.Width - 1 - x, y)
                     X1 = newWidth - 1 - x : Y1 = newHeight - 1 - y
                     bottomright = m_Channels * (X1 + Y1 * newWidth)
                     newPixels(bottomright + 0) = BorderImage.GetRed(BorderImage.Width - 1 - x, BorderImage.Height - 1 - y)
                     newPixels(bottomright + 1) = BorderImage.GetGreen(BorderImage.Width - 1 - x, BorderImage.Height - 1 - y)
                     newPixels(bottomright + 2) = BorderImage.GetBlue(BorderImage.Width - 1 - x, BorderImage.Height - 1 - y)
                     X1 = x : Y1 = newHeight - 1 - y
-                    topright = m_Channels * (X1 + Y1 * newWidth)
-                    newPixels(topright + 0) = BorderImage.GetRed(x, BorderImage.Height - 1 - y)
-                    newPixels(topright + 1) = BorderImage.GetGreen(x, BorderImage.Height - 1 - y)
-                    newPixels(topright + 2) = BorderImage.GetBlue(x, BorderImage.Height - 1 - y)
+                    bottomleft = m_Channels * (X1 + Y1 * newWidth)
+                    newPixels(bottomleft + 0) = BorderImage.GetRed(x, BorderImage.Height - 1 - y)
+                    newPixels(bottomleft + 1) = BorderImage.GetGreen(x, BorderImage.Height - 1 - y)
+                    newPixels(bottomleft + 2) = BorderImage.GetBlue(x, BorderImage.Height - 1 - y)
                 Next
             Next
 
