@@ -505,7 +505,7 @@ Partial Friend NotInheritable Class PhotoEx
     ' Returns Nothing when UpdateState refuses the busy state.
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Value As Byte, Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
@@ -513,106 +513,106 @@ Partial Friend NotInheritable Class PhotoEx
         ' Each pixel is read from three consecutive bytes stepping by m_Channels, and CByte rounds
         ' the scaled value.
         Value = CByte(255 * GetIntensity(m_Pixels(Index + 0) / 255, m_Pixels(Index + 1) / 255, m_Pixels(Index + 2) / 255))
-        a(Value) += 1
+        Counts(Value) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Function HistogramLightness() As Integer()
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Value As Byte, Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
       For X As Integer = 0 To m_Width - 1
         Value = CByte(255 * GetLightness(m_Pixels(Index + 0) / 255, m_Pixels(Index + 1) / 255, m_Pixels(Index + 2) / 255))
-        a(Value) += 1
+        Counts(Value) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Function HistogramRed() As Integer()
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Value As Integer, Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
       For X As Integer = 0 To m_Width - 1
         Value = m_Pixels(Index + 0)
-        a(Value) += 1
+        Counts(Value) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Function HistogramGreen() As Integer()
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Value As Integer, Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
       For X As Integer = 0 To m_Width - 1
         Value = m_Pixels(Index + 1)
-        a(Value) += 1
+        Counts(Value) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Function HistogramBlue() As Integer()
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Value As Integer, Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
       For X As Integer = 0 To m_Width - 1
         Value = m_Pixels(Index + 2)
-        a(Value) += 1
+        Counts(Value) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Function HistogramLevels() As Integer()
     If UpdateState(ControlState.BusyPixels) = False Then Return Nothing
 
-    Dim a(255) As Integer : FillIntArray(a, 0)
+    Dim Counts(255) As Integer : FillIntArray(Counts, 0)
     Dim Index As Integer = 0
 
     For Y As Integer = 0 To m_Height - 1
       For X As Integer = 0 To m_Width - 1
         ' Each pixel adds three counts, so the bins add up to 3 * width * height.
-        a(m_Pixels(Index + 0)) += 1
-        a(m_Pixels(Index + 1)) += 1
-        a(m_Pixels(Index + 2)) += 1
+        Counts(m_Pixels(Index + 0)) += 1
+        Counts(m_Pixels(Index + 1)) += 1
+        Counts(m_Pixels(Index + 2)) += 1
         Index += m_Channels
       Next X
     Next Y
 
     m_State = ControlState.NormalPixels
 
-    Return a
+    Return Counts
   End Function
   Friend Sub AddNoise(ByVal Level As Integer, ByVal Mono As Boolean)
     ' A Level below 1 returns before the state changes.
@@ -723,8 +723,8 @@ Partial Friend NotInheritable Class PhotoEx
     ' return keeps that rule and leaves the picture uncropped.
     If Width < 2 Or Height < 2 Then m_State = ControlState.NormalPixels : Return
 
-    Dim BitDepth As Integer = m_Channels * Width * Height - 1
-    Dim Aux() As Byte : ReDim Aux(BitDepth)
+    Dim LastIndex As Integer = m_Channels * Width * Height - 1
+    Dim Aux() As Byte : ReDim Aux(LastIndex)
     Dim I As Integer = 0, X0 As Integer, Y0 As Integer, IndexOrg As Integer
 
     For Y As Integer = 0 To Height - 1

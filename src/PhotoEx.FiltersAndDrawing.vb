@@ -563,25 +563,25 @@ Partial Friend NotInheritable Class PhotoEx
         If Level < 0 Or Level > 100 Then Return
 
         Dim CenterValue As Double
-        Dim Width As Int32
-        Dim CenterArray() As Double
+        Dim Id As Int32
+        Dim Values() As Double
 
         ' Level 0 gives 32, Level 50 gives 20.5 and Level 100 gives 9. With eight -1 weights the
         ' kernel sums to CenterValue - 8, from 24 down to 1.
         CenterValue = 9 + 23 * (100 - Level) / 100
-        Width = 1
-        ReDim CenterArray(8)
-        CenterArray(0) = -1
-        CenterArray(1) = -1
-        CenterArray(2) = -1
-        CenterArray(3) = -1
-        CenterArray(4) = CenterValue
-        CenterArray(5) = -1
-        CenterArray(6) = -1
-        CenterArray(7) = -1
-        CenterArray(8) = -1
+        Id = 1
+        ReDim Values(8)
+        Values(0) = -1
+        Values(1) = -1
+        Values(2) = -1
+        Values(3) = -1
+        Values(4) = CenterValue
+        Values(5) = -1
+        Values(6) = -1
+        Values(7) = -1
+        Values(8) = -1
 
-        Call Filter3(New PhotoEx.Matrix(Width, CenterArray))
+        Call Filter3(New PhotoEx.Matrix(Id, Values))
     End Sub
 
     Friend Sub FilterSobel(ByVal Type As Filter.SobelType)
