@@ -809,8 +809,8 @@ Partial Friend NotInheritable Class PhotoEx
     End Sub
 
     ''' <summary>
-    ''' Draws Text anchored to a corner, edge middle or side of m_Bitmap as chosen by Align. D1 and
-    ''' D2 give the anchor point, and the StringFormat places the text around it: Near starts at the
+    ''' Draws Text anchored to a corner, edge middle or side of m_Bitmap as chosen by Align. X and
+    ''' Y give the anchor point, and the StringFormat places the text around it: Near starts at the
     ''' point, Center centres on it and Far ends at it.
     ''' </summary>
     Friend Sub DrawAnnotation(ByVal Text As String, ByVal Align As Draw.AlignType,
@@ -820,107 +820,103 @@ Partial Friend NotInheritable Class PhotoEx
         If Text.Length < 1 Then Return
         If Not Me.UpdateState(ControlState.BusyBitmap) Then Return
         Dim Temp As Graphics
-        Dim sW, sH, D1, D2 As Single
-        Dim Drawer As StringFormat
+        Dim X, Y As Single
+        Dim Format As StringFormat
 
-        ' Get string length.
         Temp = Graphics.FromImage(Me.m_Bitmap)
-        ' Get length of properties.
-        sW = Temp.MeasureString(Text, Font).Width
-        sH = Temp.MeasureString(Text, Font).Height
         ' A new StringFormat is Near on both axes, so an Align with no branch draws from the
         ' top-left corner.
-        Drawer = New StringFormat
+        Format = New StringFormat
         ' Alignment.
         If Align = Draw.AlignType.VerticalLeftBottom Then
-            D1 = 0
+            X = 0
             ' Width - 1 and Height - 1 anchor on the last pixel column or row, so text aligned Far
             ' ends inside the image.
-            D2 = Me.m_Bitmap.Height - 1
+            Y = Me.m_Bitmap.Height - 1
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
             ' With DirectionVertical, Alignment works along the vertical reading direction and
             ' LineAlignment across it. Here Alignment therefore picks bottom, centre or top, and
             ' LineAlignment picks the left or right side.
-            Drawer.Alignment = StringAlignment.Far
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.Alignment = StringAlignment.Far
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.VerticalLeft Then
-            D1 = 0
+            X = 0
             ' This is floating-point division, so an odd height gives a half-pixel anchor; a
             ' height of 101 gives 50.5.
-            D2 = Me.m_Bitmap.Height / 2
+            Y = Me.m_Bitmap.Height / 2
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
-            Drawer.Alignment = StringAlignment.Center
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.Alignment = StringAlignment.Center
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.VerticalLeftTop Then
-            D1 = 0
-            D2 = 0
+            X = 0
+            Y = 0
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
-            Drawer.Alignment = StringAlignment.Near
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.Alignment = StringAlignment.Near
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.VerticalRightBottom Then
-            D1 = Me.m_Bitmap.Width - 1
-            D2 = Me.m_Bitmap.Height - 1
+            X = Me.m_Bitmap.Width - 1
+            Y = Me.m_Bitmap.Height - 1
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
-            Drawer.Alignment = StringAlignment.Far
-            Drawer.LineAlignment = StringAlignment.Far
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.Alignment = StringAlignment.Far
+            Format.LineAlignment = StringAlignment.Far
         ElseIf Align = Draw.AlignType.VerticalRight Then
-            D1 = Me.m_Bitmap.Width - 1
-            D2 = Me.m_Bitmap.Height / 2
+            X = Me.m_Bitmap.Width - 1
+            Y = Me.m_Bitmap.Height / 2
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
-            Drawer.Alignment = StringAlignment.Center
-            Drawer.LineAlignment = StringAlignment.Far
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.Alignment = StringAlignment.Center
+            Format.LineAlignment = StringAlignment.Far
         ElseIf Align = Draw.AlignType.VerticalRightTop Then
-            D1 = Me.m_Bitmap.Width - 1
-            D2 = 0
+            X = Me.m_Bitmap.Width - 1
+            Y = 0
             ' Vertical alignment. Reads from bottom to top.
-            Drawer.FormatFlags = StringFormatFlags.DirectionVertical
-            Drawer.Alignment = StringAlignment.Near
-            Drawer.LineAlignment = StringAlignment.Far
+            Format.FormatFlags = StringFormatFlags.DirectionVertical
+            Format.Alignment = StringAlignment.Near
+            Format.LineAlignment = StringAlignment.Far
         ElseIf Align = Draw.AlignType.HorizontalLeftTop Then
-            D1 = 0
-            D2 = 0
+            X = 0
+            Y = 0
             ' Horizontal alignment.
-            Drawer.Alignment = StringAlignment.Near
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.Alignment = StringAlignment.Near
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.HorizontalTop Then
-            D1 = Me.m_Bitmap.Width / 2
-            D2 = 0
+            X = Me.m_Bitmap.Width / 2
+            Y = 0
             ' Horizontal alignment.
-            Drawer.Alignment = StringAlignment.Center
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.Alignment = StringAlignment.Center
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.HorizontalRightTop Then
-            D1 = Me.m_Bitmap.Width - 1
-            D2 = 0
+            X = Me.m_Bitmap.Width - 1
+            Y = 0
             ' Horizontal alignment.
-            Drawer.Alignment = StringAlignment.Far
-            Drawer.LineAlignment = StringAlignment.Near
+            Format.Alignment = StringAlignment.Far
+            Format.LineAlignment = StringAlignment.Near
         ElseIf Align = Draw.AlignType.HorizontalLeftBottom Then
-            D1 = 0
-            D2 = Me.m_Bitmap.Height - 1
+            X = 0
+            Y = Me.m_Bitmap.Height - 1
             ' Horizontal alignment.
-            Drawer.Alignment = StringAlignment.Near
-            Drawer.LineAlignment = StringAlignment.Far
+            Format.Alignment = StringAlignment.Near
+            Format.LineAlignment = StringAlignment.Far
         ElseIf Align = Draw.AlignType.HorizontalBottom Then
-            D1 = Me.m_Bitmap.Width / 2
-            D2 = Me.m_Bitmap.Height - 1
+            X = Me.m_Bitmap.Width / 2
+            Y = Me.m_Bitmap.Height - 1
             ' Horizontal alignment.
-            Drawer.Alignment = StringAlignment.Center
-            Drawer.LineAlignment = StringAlignment.Far
+            Format.Alignment = StringAlignment.Center
+            Format.LineAlignment = StringAlignment.Far
         ElseIf Align = Draw.AlignType.HorizontalRightBottom Then
-            D1 = Me.m_Bitmap.Width - 1
-            D2 = Me.m_Bitmap.Height - 1
-            Drawer.Alignment = StringAlignment.Far
-            Drawer.LineAlignment = StringAlignment.Far
+            X = Me.m_Bitmap.Width - 1
+            Y = Me.m_Bitmap.Height - 1
+            Format.Alignment = StringAlignment.Far
+            Format.LineAlignment = StringAlignment.Far
         End If
 
         Temp.TextRenderingHint = TextMode
-        Temp.DrawString(Text, Font, Brush, D1, D2, Drawer)
-        Drawer.Dispose()
+        Temp.DrawString(Text, Font, Brush, X, Y, Format)
+        Format.Dispose()
         Temp.Dispose()
 
         ' Update control state.
