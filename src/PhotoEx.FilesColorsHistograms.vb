@@ -287,9 +287,9 @@ Partial Friend NotInheritable Class PhotoEx
         Dim Codec As Imaging.ImageCodecInfo = GetCodecInfo("image/tiff")
         If Codec Is Nothing = False Then
           Dim Parameter0 As New Imaging.EncoderParameter(Imaging.Encoder.ColorDepth, 24L)
-          Dim Parameter1 As New Imaging.EncoderParameter(Imaging.Encoder.Compression, 6L)
+          Dim Parameter1 As New Imaging.EncoderParameter(Imaging.Encoder.Compression, CLng(Imaging.EncoderValue.CompressionNone))
           If Compressed = True Then
-            Parameter1 = New Imaging.EncoderParameter(Imaging.Encoder.Compression, 2L)
+            Parameter1 = New Imaging.EncoderParameter(Imaging.Encoder.Compression, CLng(Imaging.EncoderValue.CompressionLZW))
           End If
           Dim Parameters As New Imaging.EncoderParameters(2)
           Parameters.Param(0) = Parameter0
