@@ -103,7 +103,6 @@ Partial Friend NotInheritable Class PhotoEx
 
 		Dim Total As Integer = m_Channels * m_Width * m_Height
 		Dim i As Integer
-		Dim Column(255) As Byte
 
 		Dim Red, Green, Blue As Double
 		Dim Hu, Li, Sa As Double

@@ -109,8 +109,8 @@ Partial Friend NotInheritable Class PhotoEx
         Dim Halftone(k, k) As Double
         For i = 0 To k - 1
             For j = 0 To k - 1
-                Dim X = CDbl(Sin(PI * 2 * i / k))
-                Dim Y = CDbl(Sin(PI * 2 * j / k))
+                Dim X = Sin(PI * 2 * i / k)
+                Dim Y = Sin(PI * 2 * j / k)
                 ' One sine period across times one down gives a grid of light and dark dots of
                 ' amplitude 55 * Level, indexed (x, y).
                 Halftone(j, i) = 55 * Level * X * Y

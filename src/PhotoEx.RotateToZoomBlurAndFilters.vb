@@ -123,7 +123,6 @@ Partial Friend NotInheritable Class PhotoEx
         If UpdateState(ControlState.BusyPixels) = False Then Exit Sub
 
         Dim Length As Integer = m_Channels * m_Width * m_Height
-        Dim ListOfBytes(255) As Byte
 
         Dim R As Double
         Dim G As Double
@@ -389,10 +388,9 @@ Partial Friend NotInheritable Class PhotoEx
         Dim CenterX As Double = 0.5 * m_Width
         Dim CenterY As Double = 0.5 * m_Height
         Dim Radius As Double, Theta As Double
-        Dim TotalRadius As Double = 0.5 * Sqrt(m_Width * m_Width + m_Height * m_Height)
         ' The twist angle, Radius * Zoom, grows linearly with distance from the centre. The centre
         ' stays still and the outer pixels turn the most. Zoom keeps the sign of Angle.
-        Dim Zoom As Double = 15.707963267948966 * Angle / (180 * Sqrt(m_Width * m_Width + m_Height * m_Height))
+        Dim Zoom As Double = 5 * PI * Angle / (180 * Sqrt(m_Width * m_Width + m_Height * m_Height))
         Dim Index As Integer = 0
         Dim Sx As Double
         Dim Sy As Double
@@ -571,7 +569,6 @@ Partial Friend NotInheritable Class PhotoEx
     Friend Sub Filter3(ByVal Type As Matrix)
         If UpdateState(ControlState.BusyPixels) = False Then Exit Sub
 
-        Dim Koef As Double = 0
         Dim TempBuffer(m_Channels * m_Width * m_Height - 1) As Byte
         ' The kernel reads from the unmodified copy while results are written into m_Pixels in
         ' place.
