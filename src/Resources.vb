@@ -207,20 +207,16 @@ Friend Class Resources
     ''' each in Thin, Medium, Wide order. Inserting or reordering an item shifts every later index.
     ''' </summary>
     Friend Sub New()
-        ' Each local only carries one image from its constructor to m_Items.Add.
-        Dim A, B, C, D, E, F, G, H, I, J, K, L, M, N, O, P, Q, R As Resources.Item.Image
-
         ' Each literal row below is one pixel row. The entry count must equal width times height,
         ' so this 3 by 3 grid needs 9 entries: a black ring around a single white center.
-        A = New Resources.Item.Image("Images\Borders\Simple\Thin", 3, 3, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Simple\Thin", 3, 3, _
                New Integer() { _
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
-               Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb})
-        m_Items.Add(A)
+               Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb}))
 
         ' The 6 by 6 grid needs 36 entries: a one-pixel black ring around a 4 by 4 white block.
-        B = New Resources.Item.Image("Images\Borders\Simple\Medium", 6, 6, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Simple\Medium", 6, 6, _
                New Integer() { _
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
@@ -228,11 +224,10 @@ Friend Class Resources
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb _
-               })
-        m_Items.Add(B)
+               }))
 
         ' The 9 by 9 grid needs 81 entries: a one-pixel black ring around a 7 by 7 white block.
-        C = New Resources.Item.Image("Images\Borders\Simple\Wide", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Simple\Wide", 9, 9, _
                New Integer() { _
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
@@ -243,23 +238,21 @@ Friend Class Resources
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Black.ToArgb, _
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb _
-               })
-        m_Items.Add(C)
+               }))
 
         ' The top edge is white, the left edge silver, the right edge gray and the bottom edge
         ' black. The three Emboss sizes grow these bands in step with the grid: 3, 6 and 9 pixels
         ' square.
-        D = New Resources.Item.Image("Images\Borders\Emboss\Thin", 3, 3, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Emboss\Thin", 3, 3, _
                New Integer() { _
                Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb _
-               })
-        m_Items.Add(D)
+               }))
 
         ' 36 entries. The light and dark bands are two pixels deep here, and the right column and
         ' bottom row carry the corner colors.
-        E = New Resources.Item.Image("Images\Borders\Emboss\Medium", 6, 6, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Emboss\Medium", 6, 6, _
                New Integer() { _
                Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, _
@@ -267,12 +260,11 @@ Friend Class Resources
                Color.Silver.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb _
-               })
-        m_Items.Add(E)
+               }))
 
         ' 81 entries. The bands are three pixels deep. The diagonal steps where the bands meet
         ' keep the same corner ownership as the smaller sizes.
-        F = New Resources.Item.Image("Images\Borders\Emboss\Wide", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Emboss\Wide", 9, 9, _
                New Integer() { _
                Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, _
@@ -283,22 +275,20 @@ Friend Class Resources
                Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Gray.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb _
-               })
-        m_Items.Add(F)
+               }))
 
         ' The left and top edges are gray, the right and bottom edges silver, and the center
         ' white. Flat uses the same 3, 6 and 9 sizes as Simple and Emboss.
-        G = New Resources.Item.Image("Images\Borders\Flat\Thin", 3, 3, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Flat\Thin", 3, 3, _
                New Integer() { _
                Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb _
-               })
-        m_Items.Add(G)
+               }))
 
         ' 36 entries: a gray top row and left column, a silver right column and bottom row, and a
         ' 4 by 4 white interior.
-        H = New Resources.Item.Image("Images\Borders\Flat\Medium", 6, 6, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Flat\Medium", 6, 6, _
                New Integer() { _
                Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
@@ -306,11 +296,10 @@ Friend Class Resources
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb _
-               })
-        m_Items.Add(H)
+               }))
 
         ' 81 entries with the same edge colors around a 7 by 7 white interior.
-        I = New Resources.Item.Image("Images\Borders\Flat\Wide", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Flat\Wide", 9, 9, _
                New Integer() { _
                Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Gray.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
@@ -321,14 +310,13 @@ Friend Class Resources
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, _
                Color.Gray.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb _
-               })
-        m_Items.Add(I)
+               }))
 
         ' The Brown, Blue and Grayscale families use 9, 12 and 16 pixel grids, not the 3, 6 and 9
         ' of the first three families. Their Thin size is as large as the Wide size above. Each
         ' grid uses three colors, a light, a middle and a dark one, and is symmetric about both
         ' axes and both diagonals.
-        J = New Resources.Item.Image("Images\Borders\Brown\Thin", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Brown\Thin", 9, 9, _
                New Integer() { _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
@@ -339,12 +327,11 @@ Friend Class Resources
                Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb _
-               })
-        m_Items.Add(J)
+               }))
 
         ' 144 entries for 12 by 12. The cell layout matches Blue Medium and Grayscale Medium, with
         ' only the three colors swapped.
-        K = New Resources.Item.Image("Images\Borders\Brown\Medium", 12, 12, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Brown\Medium", 12, 12, _
                New Integer() { _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
@@ -358,12 +345,11 @@ Friend Class Resources
                Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb _
-               })
-        m_Items.Add(K)
+               }))
 
         ' 256 entries for 16 by 16. The cell layout matches Blue Wide and Grayscale Wide, so a
         ' shape change here alone leaves the families out of step.
-        L = New Resources.Item.Image("Images\Borders\Brown\Wide", 16, 16, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Brown\Wide", 16, 16, _
                New Integer() { _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
@@ -381,13 +367,12 @@ Friend Class Resources
                Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, _
                Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, _
                Color.FromArgb(239, 214, 198).ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.Maroon.ToArgb, Color.FromArgb(204, 153, 153).ToArgb, Color.FromArgb(239, 214, 198).ToArgb _
-               })
-        m_Items.Add(L)
+               }))
 
         ' This grid has the same cell layout as Brown Thin. The Brown light, middle and dark
         ' colors are replaced by (204, 236, 255), (166, 202, 240) and (51, 0, 102). FromArgb with
         ' three arguments gives full alpha, and the Image constructor drops alpha anyway.
-        M = New Resources.Item.Image("Images\Borders\Blue\Thin", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Blue\Thin", 9, 9, _
                New Integer() { _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
@@ -398,11 +383,10 @@ Friend Class Resources
                Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb _
-               })
-        m_Items.Add(M)
+               }))
 
         ' 144 entries for 12 by 12, laid out cell for cell like Brown Medium.
-        N = New Resources.Item.Image("Images\Borders\Blue\Medium", 12, 12, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Blue\Medium", 12, 12, _
                New Integer() { _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
@@ -416,11 +400,10 @@ Friend Class Resources
                Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb _
-               })
-        m_Items.Add(N)
+               }))
 
         ' 256 entries for 16 by 16, laid out cell for cell like Brown Wide.
-        O = New Resources.Item.Image("Images\Borders\Blue\Wide", 16, 16, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Blue\Wide", 16, 16, _
                New Integer() { _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
@@ -438,12 +421,11 @@ Friend Class Resources
                Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, _
                Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, _
                Color.FromArgb(204, 236, 255).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(51, 0, 102).ToArgb, Color.FromArgb(166, 202, 240).ToArgb, Color.FromArgb(204, 236, 255).ToArgb _
-               })
-        m_Items.Add(O)
+               }))
 
         ' This grid has the same cell layout as Brown Thin, using White, Silver and Black as the
         ' light, middle and dark colors.
-        P = New Resources.Item.Image("Images\Borders\Grayscale\Thin", 9, 9, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Grayscale\Thin", 9, 9, _
                New Integer() { _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
@@ -454,11 +436,10 @@ Friend Class Resources
                Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.White.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb _
-               })
-        m_Items.Add(P)
+               }))
 
         ' 144 entries for 12 by 12, laid out cell for cell like Brown Medium.
-        Q = New Resources.Item.Image("Images\Borders\Grayscale\Medium", 12, 12, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Grayscale\Medium", 12, 12, _
                New Integer() { _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
@@ -472,11 +453,10 @@ Friend Class Resources
                Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb _
-               })
-        m_Items.Add(Q)
+               }))
 
         ' 256 entries for 16 by 16, laid out cell for cell like Brown Wide.
-        R = New Resources.Item.Image("Images\Borders\Grayscale\Wide", 16, 16, _
+        m_Items.Add(New Resources.Item.Image("Images\Borders\Grayscale\Wide", 16, 16, _
                New Integer() { _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
@@ -494,8 +474,7 @@ Friend Class Resources
                Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, _
                Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, _
                Color.White.ToArgb, Color.Silver.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Black.ToArgb, Color.Silver.ToArgb, Color.White.ToArgb _
-               })
-        m_Items.Add(R)
+               }))
     End Sub
 End Class
 
