@@ -363,48 +363,48 @@ Partial Friend NotInheritable Class PhotoEx
 
 		Dim RandomNum As New Random
 
-		Dim ttr, ttg, ttb As Double
-		Dim htr, htg, htb As Double
-		Dim Pi, Pj, Pos As Integer
+		Dim ThisRed, ThisGreen, ThisBlue As Double
+		Dim OtherRed, OtherGreen, OtherBlue As Double
+		Dim Index, PosY, Pos As Integer
 		Dim i, j As Integer
 
 		Dim Control As Double = 1.0 - (Penetration / 100.0)
 		Dim Overlay As Double = (Penetration / 100.0)
 
-		Pi = 0
+		Index = 0
 		For j = 0 To m_Height - 1
 			For i = 0 To m_Width - 1
 				' Random.Next excludes its upper bound, hence the +1 that allows offsets from
 				' -Distance to +Distance. Partners outside the picture are skipped, so pixels
 				' near the edges mix less often.
 				Pos = i + RandomNum.Next(0 - Distance, Distance + 1)
-				Pj = j + RandomNum.Next(0 - Distance, Distance + 1)
+				PosY = j + RandomNum.Next(0 - Distance, Distance + 1)
 
 				If (Pos >= 0) And (Pos < m_Width) And _
-				  (Pj >= 0) And (Pj < m_Height) Then
+				  (PosY >= 0) And (PosY < m_Height) Then
 					' Pos turns from a column into a byte offset here.
-					Pos = m_Channels * (Pos + Pj * m_Width)
+					Pos = m_Channels * (Pos + PosY * m_Width)
 
 					' Both pixels are blended in place, so later pixels may read values that
 					' were already mixed. At Penetration 50 both become their average, and at
 					' 100 they swap.
-					ttr = Control * m_Pixels(Pi + 0) + Overlay * m_Pixels(Pos + 0)
-					ttg = Control * m_Pixels(Pi + 1) + Overlay * m_Pixels(Pos + 1)
-					ttb = Control * m_Pixels(Pi + 2) + Overlay * m_Pixels(Pos + 2)
+					ThisRed = Control * m_Pixels(Index + 0) + Overlay * m_Pixels(Pos + 0)
+					ThisGreen = Control * m_Pixels(Index + 1) + Overlay * m_Pixels(Pos + 1)
+					ThisBlue = Control * m_Pixels(Index + 2) + Overlay * m_Pixels(Pos + 2)
 
-					htr = Control * m_Pixels(Pos + 0) + Overlay * m_Pixels(Pi + 0)
-					htg = Control * m_Pixels(Pos + 1) + Overlay * m_Pixels(Pi + 1)
-					htb = Control * m_Pixels(Pos + 2) + Overlay * m_Pixels(Pi + 2)
+					OtherRed = Control * m_Pixels(Pos + 0) + Overlay * m_Pixels(Index + 0)
+					OtherGreen = Control * m_Pixels(Pos + 1) + Overlay * m_Pixels(Index + 1)
+					OtherBlue = Control * m_Pixels(Pos + 2) + Overlay * m_Pixels(Index + 2)
 
-					m_Pixels(Pi + 0) = ttr
-					m_Pixels(Pi + 1) = ttg
-					m_Pixels(Pi + 2) = ttb
-					m_Pixels(Pos + 0) = htr
-					m_Pixels(Pos + 1) = htg
-					m_Pixels(Pos + 2) = htb
+					m_Pixels(Index + 0) = ThisRed
+					m_Pixels(Index + 1) = ThisGreen
+					m_Pixels(Index + 2) = ThisBlue
+					m_Pixels(Pos + 0) = OtherRed
+					m_Pixels(Pos + 1) = OtherGreen
+					m_Pixels(Pos + 2) = OtherBlue
 				End If
 
-				Pi += m_Channels
+				Index += m_Channels
 			Next
 		Next
 
